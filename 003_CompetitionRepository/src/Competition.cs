@@ -1,0 +1,81 @@
+using System;
+using System.Collections.Generic;
+using LoungeRepo.Core;
+using LoungeRepo.Core.Extensions;
+using System.ComponentModel;
+
+namespace CompetitionRepository
+{
+    public class Competition
+    {
+        private string name;
+
+        public Competition()
+		{
+		}
+
+        /// <summary>
+        /// Only Name raises this event; the other properties change without notice.
+        /// </summary>
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        public void OnPropertyChanged(PropertyChangedEventArgs e)
+        {
+            if (PropertyChanged != null) PropertyChanged(this, e);
+        }
+
+        public Guid Id { get; set; }
+        public string Name
+        {
+            get { return name; }
+            set
+            {
+                name = value;
+                OnPropertyChanged(new PropertyChangedEventArgs("Name"));
+            }
+        }
+        public string Location { get; set; }
+        public DateTime Date { get; set; }
+        public List<Race> Races { get; set; }
+        public List<Team> Teams { get; set; }
+
+        /// <summary>
+        /// Assigns an identifier when the competition has none and saves it keyed by that Id, so
+        /// storing again overwrites the same entry.
+        /// </summary>
+        public Competition StoreCompetition(Competition competiton)
+        {
+            var compRepo = Helpers.GetCompetitionRepository();
+            if (competiton.Id.ToString() == "00000000-0000-0000-0000-000000000000")
+            {
+                var id = Guid.NewGuid();
+                competiton.Id = id;
+            }
+
+            compRepo.Store(competiton, competiton.Id.ToString());
+            
+            return competiton;
+        }
+
+        public IEnumerable<Competition> GetCompetitions()
+        {
+            var parkRepo = Helpers.GetCompetitionRepository();
+            // All entities are read in before the extent is asked for, so it covers everything in
+            // the data folder.
+            parkRepo.PrefetchAllEntities();
+            var parkColl = parkRepo.GetExtent<Competition>();
+            return parkColl;
+        }
+
+        /// <summary>
+        /// The key is the Guid's string form, the same form used when storing.
+        /// </summary>
+        public Competition GetCompetition(Guid compId)
+        {
+            var parkRepo = Helpers.GetCompetitionRepository();
+            var comp = parkRepo.Load<Competition>(compId.ToString());
+            return comp;
+        }
+
+    }
+}

@@ -1,0 +1,10 @@
+namespace LoungeRepo.Contracts.Core
+{
+    /// <summary>
+    /// Marker interface for persisted entities
+    /// </summary>
+    public interface ILoungeRepoEntity
+    {
+        ILoungeRepoEntityIdentity GetPersistentId();
+    }
+}

@@ -1,0 +1,10 @@
+using System;
+
+namespace LoungeRepo.Contracts.Normalizer
+{
+    public interface INormalizedField
+    {
+        String Name { get; }
+        Object Value { get; }
+    }
+}

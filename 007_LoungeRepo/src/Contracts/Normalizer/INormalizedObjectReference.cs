@@ -1,0 +1,9 @@
+using System;
+
+namespace LoungeRepo.Contracts.Normalizer
+{
+    public interface INormalizedObjectReference
+    {
+        String RefId { get; }
+    }
+}

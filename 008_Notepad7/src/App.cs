@@ -1,0 +1,12 @@
+using System.Windows;
+using System.Windows.Markup;
+
+namespace Notepad_7
+{
+    /// <summary>
+    /// Interaction logic for App.xaml
+    /// </summary>
+    public partial class App : Application
+    {
+    }
+}
