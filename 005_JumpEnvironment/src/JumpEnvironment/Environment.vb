@@ -29,7 +29,7 @@ Public Class Environment
     Private Sub ChangeEnvironment()
         ' With no Case Else, any other ChangeAction value closes nothing.
         Select Case ChangeAction
-            Case EnvironmentChangeAction.Ask
+            Case EnvironmentChangeAction.AskForClose
                 If AskForClose() Then
                     CloseAction()
                 End If
