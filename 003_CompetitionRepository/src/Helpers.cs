@@ -16,5 +16,10 @@ namespace CompetitionRepository
 
             return new LoungeRepository(folder);
         }
+
+        internal static bool IsNotNull(this object value)
+        {
+            return value != null;
+        }
     }
 }
