@@ -13,7 +13,7 @@ namespace CompetitionStopwatch
             return String.Format("{0:00.00}", secs).Replace(",", ":");
         }
 
-        public static void Log(Exception e)
+        public static void Log(this Exception e)
         {
             var filename = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),
                             "CompetitionStopwatchLog", "Errors.log");

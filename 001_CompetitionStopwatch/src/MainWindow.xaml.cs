@@ -125,9 +125,9 @@ namespace CompetitionStopwatch {
             ctrlCertificates.ResultTable = ctrlResults.ResultTable;
             // At most one clock per team, since each clock is assigned its own team.
             NumericUpDownClockCount.Maximum = competition.Teams.Count;
+            ComboBoxRaceSelector.ItemsSource = competition.Races;
             SelectFirstRace();
             RibbonEnableCheck();
-            ComboBoxRaceSelector.ItemsSource = competition.Races;
             // Rebuilds the clocks, so any change of competition, teams or races discards clocks
             // that are already running or stopped.
             InsertClocks();

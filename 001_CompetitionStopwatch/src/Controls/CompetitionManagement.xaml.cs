@@ -5,6 +5,7 @@ using System.Windows;
 using CompetitionRepository;
 using System.ComponentModel;
 using System.Windows.Controls;
+using PGK.Extensions;
 
 
 namespace CompetitionStopwatch.Controls
