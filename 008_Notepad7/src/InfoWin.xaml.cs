@@ -9,5 +9,9 @@ namespace Notepad_7 {
             InitializeComponent();
             this.VersionLabel.Content = "Version " + System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
         }
+
+        private void button1_Click(object sender, RoutedEventArgs e) {
+            Close();
+        }
     }
 }
