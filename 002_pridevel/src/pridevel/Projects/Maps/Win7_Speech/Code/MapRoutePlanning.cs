@@ -76,7 +76,7 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
         // If 'yes' you say 'yes' the correct position is correct and will be 
         // processed. If 'no' you say 'no' it is not the correct position and 
         // you try speaking some more time until it is correct.
-        private Choices _choices = new Choices(new string[] { "yes", "no", "quite" });
+        private Choices _choices = new Choices(new string[] { "yes", "no", "cancel" });
 
         /// <summary>
         /// You use two engines and two grammar files. One to get the 

@@ -1,0 +1,8 @@
+using System.Windows;
+
+namespace pridevel.Projects.Maps.Win7_Speech
+{
+    public partial class App : Application
+    {
+    }
+}
