@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
 using JustTweets.Domain.FeedProvider;
-using JustTweets.Domain.Exceptions;
 using System.Windows;
 using JustTweets.ViewModel;
 
