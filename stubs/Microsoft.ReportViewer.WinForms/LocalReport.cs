@@ -23,8 +23,8 @@ namespace Microsoft.Reporting.WinForms
             Value = value;
         }
 
-        public string Name { get; set; }
-        public object Value { get; set; }
+        internal string Name { get; private set; }
+        internal object Value { get; private set; }
     }
 
     public class LocalReport

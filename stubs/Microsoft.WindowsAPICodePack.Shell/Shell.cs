@@ -217,7 +217,7 @@ namespace Microsoft.WindowsAPICodePack.Shell
             ResourceId = resourceId;
         }
 
-        public string ModuleName { get; private set; }
-        public int ResourceId { get; private set; }
+        internal string ModuleName { get; private set; }
+        internal int ResourceId { get; private set; }
     }
 }

@@ -17,8 +17,8 @@ namespace Microsoft.WindowsAPICodePack.Taskbar
             Title = titleValue;
         }
 
-        public string Path { get; private set; }
-        public string Title { get; private set; }
+        internal string Path { get; private set; }
+        internal string Title { get; private set; }
         public string Arguments { get; set; }
         public IconReference IconReference { get; set; }
     }
@@ -72,9 +72,9 @@ namespace Microsoft.WindowsAPICodePack.Taskbar
             get { return instance; }
         }
 
-        public TaskbarProgressBarState ProgressState { get; private set; }
-        public int ProgressValue { get; private set; }
-        public int ProgressMaximum { get; private set; }
+        internal TaskbarProgressBarState ProgressState { get; private set; }
+        internal int ProgressValue { get; private set; }
+        internal int ProgressMaximum { get; private set; }
 
         public void SetProgressState(TaskbarProgressBarState state)
         {
