@@ -68,7 +68,7 @@ namespace CompetitionStopwatch
             isRunning = false;
         }
 
-        private DispatcherTimer _timer;
+        private DispatcherTimer _timer = new DispatcherTimer();
     
     }
 

@@ -13,7 +13,8 @@ namespace Microsoft.Windows.Controls
     }
 
     /// <summary>
-    /// A number between Minimum and Maximum, shown with a button to raise and one to lower it.
+    /// A number between Minimum and Maximum, shown with a button to raise and one to lower it;
+    /// the buttons take no keyboard focus, so keys go on to the window.
     /// </summary>
     public class NumericUpDown : ContentControl
     {
@@ -33,9 +34,9 @@ namespace Microsoft.Windows.Controls
         {
             var text = new TextBlock { Margin = new Thickness(4, 0, 4, 0), VerticalAlignment = VerticalAlignment.Center };
             text.SetBinding(TextBlock.TextProperty, new System.Windows.Data.Binding("Value") { Source = this });
-            var down = new RepeatButton { Content = "-" };
+            var down = new RepeatButton { Content = "-", Focusable = false };
             down.Click += (s, e) => Value--;
-            var up = new RepeatButton { Content = "+" };
+            var up = new RepeatButton { Content = "+", Focusable = false };
             up.Click += (s, e) => Value++;
             var panel = new StackPanel { Orientation = Orientation.Horizontal };
             panel.Children.Add(down);
