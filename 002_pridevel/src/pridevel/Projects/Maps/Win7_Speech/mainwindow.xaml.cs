@@ -166,8 +166,10 @@ namespace pridevel.Projects.Maps.Win7_Speech
                     webBrowser.InvokeScript("setRouteParameter", args.StartPosition, args.StopPosition);
                     webBrowser.InvokeScript("CalcRoute");
 
-                    //speech recognization start
-                    this.recognizer.RecognizeAsync(RecognizeMode.Multiple);
+                    //speech recognization start, through the button, which also sets the input
+                    // (not yet set when started from the jump-list task) and shows the state
+                    this._startRec = true;
+                    _speech_status_Click(this, null);
                 };
 
                 this._routePlanning.Planning_StartPosition();
