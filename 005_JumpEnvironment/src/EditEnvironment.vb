@@ -11,10 +11,6 @@ Public Class EditEnvironment
             EnvironmentHelper.CreateDefaultEnvironmentsFile()
         End If
 
-        If Not ApplicationConfig.ShowEditorOnStartup Then
-            HideWindow()
-        End If
-
         ' Relative paths resolve against the current working directory, so the img folder must be
         ' found there, also when started automatically.
         Icon = New Drawing.Icon("img\gear.ico")
@@ -35,6 +31,15 @@ Public Class EditEnvironment
         AddHandler EnvManager.EnvironmentRecognized, AddressOf EnvironmentRecognized
 
         UpdateCombobox()
+    End Sub
+
+    ''' <summary>
+    ''' Hidden once shown: the form is shown when Load returns, which would undo a hide in Load.
+    ''' </summary>
+    Private Sub EditEnvironment_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+        If Not ApplicationConfig.ShowEditorOnStartup Then
+            HideWindow()
+        End If
     End Sub
 
     Private Sub UpdateCombobox()
@@ -177,7 +182,7 @@ Public Class EditEnvironment
     Private Sub EditorBeimStartenÖffnenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EditorBeimStartenÖffnenToolStripMenuItem.Click
         EditorBeimStartenÖffnenToolStripMenuItem.Checked = Not EditorBeimStartenÖffnenToolStripMenuItem.Checked
 
-        ' Only read in Load, so the change takes effect on the next start.
+        ' Only read when the form is first shown, so the change takes effect on the next start.
         ApplicationConfig.ShowEditorOnStartup = EditorBeimStartenÖffnenToolStripMenuItem.Checked
     End Sub
 

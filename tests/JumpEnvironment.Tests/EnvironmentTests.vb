@@ -82,4 +82,20 @@ Public Class EnvironmentTests
         Assert.Equal(EnvironmentChangeAction.Close, saved.ChangeAction)
         Assert.Equal("/usr/bin/xterm", saved.Applications.Single().FilePath)
     End Sub
+
+    <Fact>
+    Public Sub EditorStaysHiddenOnceShownWhenNotOpenedAtStartup()
+        Dim settings = ApplicationConfig.Config.AppSettings.Settings
+        For Each key In {"AutoStart", "ShowEditorOnStartup"}
+            settings.Remove(key)
+            settings.Add(key, "False")
+        Next
+        Using editor As New EditEnvironment()
+            editor.Show()
+            Windows.Forms.Application.DoEvents()
+
+            Assert.False(editor.Visible)
+            Assert.NotNull(editor.EnvManager)
+        End Using
+    End Sub
 End Class
