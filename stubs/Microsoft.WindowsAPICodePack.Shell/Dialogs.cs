@@ -7,14 +7,11 @@ namespace Microsoft.WindowsAPICodePack.Dialogs
     public enum TaskDialogStandardIcon
     {
         None,
-        Warning,
-        Error,
-        Information
+        Error
     }
 
     public enum TaskDialogStandardButtons
     {
-        None,
         Ok
     }
 

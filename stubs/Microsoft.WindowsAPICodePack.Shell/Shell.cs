@@ -1,6 +1,7 @@
 // Stand-in for the Windows API Code Pack's shell objects, which no registry here serves. The
 // Windows shell is the host; this stand-in works over the file system: a path is a ShellObject, a
-// folder a ShellContainer, a *.library-ms file a library, and Computer lists the drives.
+// folder a ShellContainer, a *.library-ms file a library (its known folders are this machine's),
+// and Computer lists the drives.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -75,11 +76,31 @@ namespace Microsoft.WindowsAPICodePack.Shell
     }
 
     /// <summary>
-    /// A library (*.library-ms): it holds the folders that its file names.
+    /// A library (*.library-ms): it holds the folders that its file names, by path or, as Windows'
+    /// own libraries do, as knownfolder:{GUID}.
     /// </summary>
     public class ShellNonFileSystemFolder : ShellContainer
     {
+        private static readonly Dictionary<string, Environment.SpecialFolder> knownFolders =
+            new Dictionary<string, Environment.SpecialFolder>(StringComparer.OrdinalIgnoreCase)
+        {
+            { "knownfolder:{FDD39AD0-238F-46AF-ADB4-6C85480369C7}", Environment.SpecialFolder.MyDocuments },
+            { "knownfolder:{4BD8D571-6D19-48D3-BE97-422220080E43}", Environment.SpecialFolder.MyMusic },
+            { "knownfolder:{33E28130-4E1E-4676-835A-98395C3BC3BB}", Environment.SpecialFolder.MyPictures },
+            { "knownfolder:{18989B1D-99B5-455B-841C-AB7C74E4DDFC}", Environment.SpecialFolder.MyVideos },
+            { "knownfolder:{ED4824AF-DCE4-45A8-81E2-FC7965083634}", Environment.SpecialFolder.CommonDocuments },
+            { "knownfolder:{3214FAB5-9757-4298-BB61-92A9DEAA44FF}", Environment.SpecialFolder.CommonMusic },
+            { "knownfolder:{B6EBFB86-6907-413C-9AF7-4FC2ABF07CC5}", Environment.SpecialFolder.CommonPictures },
+            { "knownfolder:{2400183A-6185-49FB-A2D8-4A392A602BA3}", Environment.SpecialFolder.CommonVideos }
+        };
+
         internal ShellNonFileSystemFolder(string parsingName) : base(parsingName) { }
+
+        private static string FolderPath(string url)
+        {
+            Environment.SpecialFolder folder;
+            return knownFolders.TryGetValue(url, out folder) ? Environment.GetFolderPath(folder) : url;
+        }
 
         internal override string DisplayName
         {
@@ -89,7 +110,7 @@ namespace Microsoft.WindowsAPICodePack.Shell
         public override IEnumerator<ShellObject> GetEnumerator()
         {
             return XDocument.Load(ParsingName).Descendants().Where(e => e.Name.LocalName == "url")
-                            .Select(url => FromParsingName(url.Value)).GetEnumerator();
+                            .Select(url => FromParsingName(FolderPath(url.Value))).GetEnumerator();
         }
     }
 

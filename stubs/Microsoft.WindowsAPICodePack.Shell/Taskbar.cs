@@ -1,6 +1,10 @@
-// Stand-in for the Windows API Code Pack's taskbar support, which no registry here serves. The
-// taskbar is the host: the jump list and the progress state are kept, not shown.
+// Stand-in for the Windows API Code Pack's taskbar support, which no registry here serves. It
+// hands on to the framework's own taskbar classes: the user tasks go to the application's
+// System.Windows.Shell.JumpList, the progress to the main window's TaskbarItemInfo.
+using System;
 using System.Collections.Generic;
+using System.Windows;
+using System.Windows.Shell;
 using Microsoft.WindowsAPICodePack.Shell;
 
 namespace Microsoft.WindowsAPICodePack.Taskbar
@@ -47,10 +51,30 @@ namespace Microsoft.WindowsAPICodePack.Taskbar
         }
 
         /// <summary>
-        /// Hands the tasks to the taskbar, which this stand-in doesn't have.
+        /// Hands the tasks to the running application's jump list, which applies it: a link is a
+        /// task, a separator a task without a title.
         /// </summary>
         public void Refresh()
         {
+            var jumpList = new System.Windows.Shell.JumpList();
+            foreach (var task in userTasks)
+            {
+                var link = task as JumpListLink;
+                var jumpTask = new JumpTask();
+                if (link != null)
+                {
+                    jumpTask.ApplicationPath = link.Path;
+                    jumpTask.Title = link.Title;
+                    jumpTask.Arguments = link.Arguments;
+                    if (link.IconReference != null)
+                    {
+                        jumpTask.IconResourcePath = link.IconReference.ModuleName;
+                        jumpTask.IconResourceIndex = link.IconReference.ResourceId;
+                    }
+                }
+                jumpList.JumpItems.Add(jumpTask);
+            }
+            System.Windows.Shell.JumpList.SetJumpList(Application.Current, jumpList);
         }
     }
 
@@ -58,9 +82,7 @@ namespace Microsoft.WindowsAPICodePack.Taskbar
     {
         NoProgress,
         Indeterminate,
-        Normal,
-        Error,
-        Paused
+        Error
     }
 
     public class TaskbarManager
@@ -72,19 +94,30 @@ namespace Microsoft.WindowsAPICodePack.Taskbar
             get { return instance; }
         }
 
-        internal TaskbarProgressBarState ProgressState { get; private set; }
-        internal int ProgressValue { get; private set; }
-        internal int ProgressMaximum { get; private set; }
-
         public void SetProgressState(TaskbarProgressBarState state)
         {
-            ProgressState = state;
+            OnMainWindow(info => info.ProgressState = state == TaskbarProgressBarState.NoProgress
+                ? TaskbarItemProgressState.None
+                : (TaskbarItemProgressState)Enum.Parse(typeof(TaskbarItemProgressState), state.ToString()));
         }
 
         public void SetProgressValue(int currentValue, int maximumValue)
         {
-            ProgressValue = currentValue;
-            ProgressMaximum = maximumValue;
+            OnMainWindow(info => info.ProgressValue = (double)currentValue / maximumValue);
+        }
+
+        /// <summary>
+        /// Sets the main window's taskbar item, made when it has none, on the window's thread.
+        /// </summary>
+        private static void OnMainWindow(Action<TaskbarItemInfo> set)
+        {
+            Application.Current.Dispatcher.Invoke(() =>
+            {
+                var window = Application.Current.MainWindow;
+                if (window.TaskbarItemInfo == null)
+                    window.TaskbarItemInfo = new TaskbarItemInfo();
+                set(window.TaskbarItemInfo);
+            });
         }
     }
 }

@@ -1,6 +1,7 @@
 // Stand-in for the Windows API Code Pack's WPF parts, which no registry here serves. Window
 // composition is the host: GlassWindow is a plain window without glass. ExplorerBrowser lists the
-// items of the current folder (see Shell.cs); a double-click opens a folder.
+// items of the current folder (see Shell.cs); a double-click opens a folder, or reports why it
+// can't.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -66,8 +67,17 @@ namespace Microsoft.WindowsAPICodePack.Controls.WindowsPresentationFoundation
             items.MouseDoubleClick += (s, e) =>
             {
                 var folder = items.SelectedItem as ShellContainer;
-                if (folder != null)
+                if (folder == null)
+                    return;
+                try
+                {
                     Navigate(folder);
+                }
+                catch (Exception ex)
+                {
+                    // A folder that can't be listed is reported; the view stays where it was.
+                    MessageBox.Show(ex.Message, folder.ParsingName, MessageBoxButton.OK, MessageBoxImage.Error);
+                }
             };
             Content = items;
         }
