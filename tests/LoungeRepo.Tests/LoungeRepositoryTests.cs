@@ -8,6 +8,7 @@ using LoungeRepo.Contracts.Normalizer;
 using LoungeRepo.Core;
 using LoungeRepo.Core.Extensions;
 using LoungeRepo.Normalizer;
+using LoungeRepo.Serialization;
 using Xunit;
 
 namespace LoungeRepo.Tests
@@ -109,6 +110,15 @@ namespace LoungeRepo.Tests
             Assert.Empty(repository.GetExtent<Node>());
             Assert.Throws<EntityStoreException>(() => repository.Load<Node>("gone"));
             Assert.Throws<EntityStoreException>(() => new LoungeRepository(root).Load("never", ""));
+        }
+
+        [Fact]
+        public void SerializedEntityIsReadFromItsStart()
+        {
+            var serializer = new BinarySerializer();
+            var normalized = new EntityNormalizer(id => null, (entity, id) => { }).Normalize(new Customer { Id = "c1", Name = "Ann" }).Single();
+
+            Assert.Equal("c1", serializer.Deserialize(serializer.Serialize(normalized)).Id);
         }
 
         [Fact]

@@ -19,6 +19,7 @@ namespace LoungeRepo.Serialization
 
             var formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter();
             formatter.Serialize(stream.Blob, entity);
+            stream.Blob.Seek(0, SeekOrigin.Begin);
 
             return stream;
         }
