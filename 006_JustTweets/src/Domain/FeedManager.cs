@@ -42,8 +42,13 @@ namespace JustTweets.Domain {
 
 		private void LoadAndAddColumns() {
 			_initPhase = true;
-			LoadAndAddColumnsAsInit();
-			_initPhase = false;
+			try {
+				LoadAndAddColumnsAsInit();
+			}
+			finally {
+				// Cleared also when loading fails, so later changes are saved again.
+				_initPhase = false;
+			}
 		}
 
 		private void LoadAndAddColumnsAsInit() {

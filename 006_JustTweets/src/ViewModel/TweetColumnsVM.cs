@@ -22,6 +22,9 @@ namespace JustTweets.ViewModel
         public TweetColumnsVM(FeedManager feeds)
         {
             _feeds = feeds;
+            // An empty handler keeps PropertyChanged non-null, so AddColumn can raise it before a
+            // view subscribes.
+            PropertyChanged += delegate { };
             SetupBindableProperties();
         }
 

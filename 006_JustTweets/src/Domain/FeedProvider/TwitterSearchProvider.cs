@@ -13,9 +13,9 @@ namespace JustTweets.Domain.FeedProvider
 
         public override TwitterFeed Get(string identifier)
         {
-        	// An unencoded "#" would start the URL fragment and drop the query, so "#wpf" is sent
-        	// as "%23wpf". The returned link uses the same encoded text.
-        	identifier = identifier.Replace("#", "%23");
+        	// The query is URL-encoded, so "#wpf" is sent as "%23wpf" and "&" or "+" stay part of
+        	// it. The returned link uses the same encoded text.
+        	identifier = Uri.EscapeDataString(identifier);
         		
 			string address = "http://search.twitter.com/search.atom?q=" + identifier;
 
