@@ -38,6 +38,7 @@ namespace CompetitionStopwatch {
             InitializeComponent();
             ctrlCompManage.PropertyChanged += compManage_PropertyChanged;
             timer = new CompetitionTimer();
+            timer.Tick += timer_Tick;
             // The taskbar starts in Normal, so the first wrap in ProgressTaskBar moves it to
             // Paused.
             TaskbarItemInfo.ProgressState = TaskbarItemProgressState.Normal;
@@ -141,14 +142,14 @@ namespace CompetitionStopwatch {
         private void RibbonWindow_Loaded(object sender, RoutedEventArgs e) {
             string lastCompetition = Settings.Default.LastCompetition;
             if (lastCompetition.IsNotEmpty()) {
-                // An exception from parsing the stored id or from loading the competition is
-                // swallowed. If no competition results, the management dialog opens below.
+                // An exception from parsing the stored id, loading the competition or setting it up
+                // is swallowed and drops the competition, so the management dialog opens below.
                 try {
                     CurrentCompetition = (new Competition()).GetCompetition(new Guid(lastCompetition));
                     SetCurrentCompetition(currentCompetition);
                 }
                 catch {
-                    // ignored
+                    CurrentCompetition = null;
                 }
             }
 
@@ -187,7 +188,6 @@ namespace CompetitionStopwatch {
                     clock.IsRunning = true;
                 }
                 timer.Start();
-                timer.Tick += timer_Tick;
             }
         }
 

@@ -113,14 +113,19 @@ namespace CompetitionStopwatch.Controls
                 }
                 Warning[] warnings;
                 m_streams = new List<Stream>();
-                // Render asks CreateStream for each stream it writes.
-                report.Render(outputType, deviceInfo, CreateStream, out warnings);
-
-                foreach (Stream stream in m_streams)
+                try
                 {
-                    stream.Position = 0;
-                    stream.Close();
-                    stream.Dispose();
+                    // Render asks CreateStream for each stream it writes.
+                    report.Render(outputType, deviceInfo, CreateStream, out warnings);
+                }
+                finally
+                {
+                    foreach (Stream stream in m_streams)
+                    {
+                        stream.Position = 0;
+                        stream.Close();
+                        stream.Dispose();
+                    }
                 }
             }
         }

@@ -65,9 +65,10 @@ namespace CompetitionStopwatch.Controls
             get { return currentCompetition; }
             set
             {
-                // A null competition throws here before the field is changed.
-                this.cbTeam.ItemsSource = value.Teams;
+                // The field is set first, so a selection that the new item source clears is not
+                // recorded in the old competition. A null competition throws at the item source.
                 currentCompetition = value;
+                this.cbTeam.ItemsSource = value.Teams;
             }
         }
 

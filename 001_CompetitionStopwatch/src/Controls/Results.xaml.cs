@@ -116,10 +116,6 @@ namespace CompetitionStopwatch.Controls
 
                     resultTable.Add(data);
 
-                    // This runs only once a team has been added, so a competition without any
-                    // times leaves the visibility as it was.
-                    SetListVisibility();
-
                     i++;
                     foreach (var race in races)
                     {
@@ -136,6 +132,9 @@ namespace CompetitionStopwatch.Controls
                     dataTable.Rows.Add(row);
                 }
 
+                // Runs for every competition, so one without any times collapses the list.
+                SetListVisibility();
+
                 listViewResults.ItemsSource = dataTable.DefaultView;
 
                 //Column size setup
@@ -149,7 +148,7 @@ namespace CompetitionStopwatch.Controls
                 for (int j = 2; j < listViewResults.Columns.Count; j++)
                 {
                     listViewResults.Columns[j].Width = 80;
-                    width += listViewResults.Columns[j].ActualWidth;
+                    width += listViewResults.Columns[j].Width.Value;
                 }
 
                 // Total width is the race columns plus a fixed allowance for the first two. For
