@@ -98,7 +98,7 @@ namespace pridevel.Projects.Maps.Win7_Speech
             Microsoft.Wpf.Samples.BaseLibrary.GlassEffectHelper.EnableGlassEffect(this);
             // The page is fed as a stream, so the map scripts called through InvokeScript exist
             // only after the Navigated event fires.
-            webBrowser.NavigateToStream(new StreamReader(_startup_path + @"\map.htm").BaseStream);
+            webBrowser.NavigateToStream(new MemoryStream(File.ReadAllBytes(_startup_path + @"\map.htm")));
 
             #region JumpList
             JumpList jpRoutePlanning = JumpList.CreateJumpList();
@@ -141,8 +141,9 @@ namespace pridevel.Projects.Maps.Win7_Speech
                 //speech recognization stop
                 this.recognizer.RecognizeAsyncCancel();
 
-                // A new planner is made on every call and the previous one is not disposed here;
-                // only the stop button disposes the current one.
+                // A new planner is made on every call; the previous one is disposed first, so its
+                // engines stop listening.
+                if (this._routePlanning != null) this._routePlanning.Dispose();
                 this._routePlanning = new MapRoutePlanning();
 
                 //routeplanning start
@@ -280,7 +281,8 @@ namespace pridevel.Projects.Maps.Win7_Speech
                 // disposes the same instance again.
                 if(_routePlanning != null) _routePlanning.Dispose();
                 this._speech_status.Content = "Start recognization";
-                this._startRec = true;
+                // Before the page has loaded the flag stays false, so the next click cannot start.
+                this._startRec = _isNavigated;
                 status.Text = "Recognization stopped...";
             }
         }
@@ -321,8 +323,8 @@ namespace pridevel.Projects.Maps.Win7_Speech
         private void expand_Unchecked(object sender, RoutedEventArgs e)
         {
             Storyboard _storyboard = this.FindResource("collapse_window") as Storyboard;
-            // A handler is added on every collapse and never removed, so after n collapses the
-            // completion handler runs n times; its effect is the same each time.
+            // The handler is removed before it is added, so it runs once per collapse.
+            _storyboard.Completed -= _animation_Completed;
             _storyboard.Completed += new EventHandler(_animation_Completed);
             _storyboard.Begin();
         }

@@ -292,8 +292,10 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
             // This is kept even before the user confirms it; a later "no" and a new recognition
             // overwrite it.
             _startPosition = e.Result.Text; // get the postion the user speaks
-            // unsubscribe the previous repeater handler
+            // unsubscribe the previous repeater handlers, so a yes or no reaches only the handler
+            // for the start
             _repeater.SpeechRecognized -= _repeater_Start_SpeechRecognized;
+            _repeater.SpeechRecognized -= _repeater_Stop_SpeechRecognized;
             // listen for spoken positions
             _repeater.SpeechRecognized += new EventHandler<SpeechRecognizedEventArgs>(_repeater_Start_SpeechRecognized);
 
