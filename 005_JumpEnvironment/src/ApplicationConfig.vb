@@ -55,9 +55,9 @@ Public Class ApplicationConfig
     End Sub
 
     Public Shared Sub AddAutoStartKey()
-        ' Writing under LocalMachine usually needs administrator rights, and OpenSubKey returns
-        ' Nothing when the key is missing.
-        Dim rkApp As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+        ' The current user's Run key needs no administrator rights; OpenSubKey returns Nothing
+        ' when the key is missing.
+        Dim rkApp As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
 
         ' Adding and removing use the same value name, so adding twice just overwrites it.
         rkApp.SetValue(My.Application.Info.AssemblyName, Application.ExecutablePath)
@@ -66,7 +66,7 @@ Public Class ApplicationConfig
     End Sub
 
     Public Shared Sub RemoveAutoStartKey()
-        Dim rkApp As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+        Dim rkApp As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
 
         ' False means an absent value is not an error.
         rkApp.DeleteValue(My.Application.Info.AssemblyName, False)

@@ -5,14 +5,15 @@ Public Class EditEnvironment
     Public EnvEditor As EnvironmentEditor
 
     Private Sub EditEnvironment_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Relative paths (the img folder, the environments file) resolve against the working
+        ' directory, so it is set to the program folder, also when started automatically.
+        IO.Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
 
         If Not EnvironmentHelper.EnvironmentsFileExists Then
             'Es gibt keine Umgebungs-XML
             EnvironmentHelper.CreateDefaultEnvironmentsFile()
         End If
 
-        ' Relative paths resolve against the current working directory, so the img folder must be
-        ' found there, also when started automatically.
         Icon = New Drawing.Icon("img\gear.ico")
         NotifyMain.Icon = New Drawing.Icon("img\gears_play.ico")
 
@@ -95,14 +96,17 @@ Public Class EditEnvironment
             Case ERecognizerState.Listening
                 EnvManager.StartListening()
                 ShowMessage("Warte auf Befehl..", 100)
+                NotifyMain.Icon.Dispose()
                 NotifyMain.Icon = New Drawing.Icon("img\gears_recording.ico")
             Case ERecognizerState.Recognized
                 EnvManager.StopListening()
                 ShowMessage("Befehl erkannt!", 10)
+                NotifyMain.Icon.Dispose()
                 NotifyMain.Icon = New Drawing.Icon("img\gears_play.ico")
             Case ERecognizerState.Stopped
                 EnvManager.StopListening()
                 ShowMessage("Gestoppt..", 5)
+                NotifyMain.Icon.Dispose()
                 NotifyMain.Icon = New Drawing.Icon("img\gears_play.ico")
         End Select
     End Sub

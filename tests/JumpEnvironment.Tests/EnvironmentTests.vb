@@ -90,6 +90,8 @@ Public Class EnvironmentTests
             settings.Remove(key)
             settings.Add(key, "False")
         Next
+        ' Started from another folder, as by the autostart entry.
+        Directory.SetCurrentDirectory(folder)
         Using editor As New EditEnvironment()
             editor.Show()
             Windows.Forms.Application.DoEvents()
@@ -97,5 +99,20 @@ Public Class EnvironmentTests
             Assert.False(editor.Visible)
             Assert.NotNull(editor.EnvManager)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoStartKeyIsWrittenUnderTheCurrentUser()
+        Dim paths = Function()
+                        Using run = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
+                            Return run.GetValueNames().Select(Function(name) run.GetValue(name)).ToList()
+                        End Using
+                    End Function
+        paths() ' creates the key where it is missing, as it never is on Windows
+        ApplicationConfig.AddAutoStartKey()
+
+        Assert.Contains(Windows.Forms.Application.ExecutablePath, paths())
+        ApplicationConfig.RemoveAutoStartKey()
+        Assert.DoesNotContain(Windows.Forms.Application.ExecutablePath, paths())
     End Sub
 End Class

@@ -33,7 +33,7 @@ Public Class Application
         ' Closing goes by ID, not by FilePath.
         Dim app As Process = Process.GetProcessById(ID)
         If app IsNot Nothing Then
-            app.Kill()
+            app.CloseMainWindow()
         End If
     End Sub
 

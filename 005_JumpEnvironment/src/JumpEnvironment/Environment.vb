@@ -39,9 +39,12 @@ Public Class Environment
     End Sub
 
     Private Sub CloseAction()
-        ' Kill ends each program at once without letting it save, so unsaved work there is lost.
+        ' Only programs outside this environment are closed; each is asked to close its window,
+        ' so it can offer to save.
         For Each app As Application In EnvironmentHelper.GetCurrentOpenApplications(False)
-            app.Close()
+            If Not Applications.Any(Function(own) String.Equals(own.FilePath, app.FilePath, StringComparison.OrdinalIgnoreCase)) Then
+                app.Close()
+            End If
         Next
     End Sub
 

@@ -20,7 +20,7 @@ Namespace JumpEnvironment
 			' Deferred query: each process is tested as the loop pulls it, so the check against
 			' applications sees entries already added and keeps only the first process per
 			' executable path.
-			Dim processen = From p In Process.GetProcesses() Where p.MainWindowHandle <> IntPtr.Zero AndAlso Not ApplicationBlacklist.Contains(p.ProcessName) AndAlso applications.Where(Function(s) s.FilePath = p.MainModule.FileName).Count = 0 Select p
+			Dim processen = From p In Process.GetProcesses() Where p.MainWindowHandle <> IntPtr.Zero AndAlso Not ApplicationBlacklist.Contains(p.ProcessName) AndAlso CanReadMainModule(p) AndAlso applications.Where(Function(s) s.FilePath = p.MainModule.FileName).Count = 0 Select p
 
 			For Each aktProcess As Process In processen
 				Dim aktApp As Application = New Application(aktProcess.MainModule.FileName, aktProcess.MainModule.FileVersionInfo.FileDescription)
@@ -29,6 +29,17 @@ Namespace JumpEnvironment
 			Next
 
 			Return applications
+		End Function
+
+		''' <summary>
+		''' The main module of an elevated process, or of one with another bitness, can't be read.
+		''' </summary>
+		Private Shared Function CanReadMainModule(p As Process) As Boolean
+			Try
+				Return p.MainModule IsNot Nothing
+			Catch ex As ComponentModel.Win32Exception
+				Return False
+			End Try
 		End Function
 
 		Public Shared Function EnvironmentsFileExists() As Boolean

@@ -23,13 +23,18 @@ Namespace JumpEnvironment
 		End Sub
 
 		Public Sub LoadGrammar(commands As String())
+			' Without an engine (its creation failed and was shown) there is nothing to load into.
+			If Recognizer Is Nothing Then Return
+			' Unloading first replaces the old command set instead of adding to it.
+			Recognizer.UnloadAllGrammars()
+			' Choices need at least one command, so without any no grammar is loaded.
+			If commands.Length = 0 Then Return
+
 			Dim Gbuilder As New GrammarBuilder()
 			Gbuilder.Append(New Choices(commands))
 
 			Dim gram As Grammar = New Grammar(Gbuilder)
 
-			' Unloading first replaces the old command set instead of adding to it.
-			Recognizer.UnloadAllGrammars()
 			Recognizer.LoadGrammar(gram)
 		End Sub
 
