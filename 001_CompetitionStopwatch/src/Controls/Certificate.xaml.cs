@@ -18,7 +18,7 @@ namespace CompetitionStopwatch.Controls
     {
         /// <summary>
         /// Collects every stream CreateStream opens during one Render call. It is reset for each
-        /// certificate and closed once Render returns.
+        /// certificate and closed once Render returns or throws.
         /// </summary>
         private IList<Stream> m_streams;
         private String filename;
