@@ -1,5 +1,4 @@
 using System.Windows;
-using System.Windows.Markup;
 
 namespace Notepad_7
 {
