@@ -38,10 +38,10 @@ namespace LoungeRepo.DispatcherEntityStore
             state.RegisteredEntityStores.Add(new State.PartitionEntityStoreRegistration { PartitionNamePattern = DEFAULT_PARTITION_NAME_PATTERN, EntityStore = partitionEntityStore });
         }
 
-        public void RegisterPartitionEntityStore(Regex paritionNamePattern, IEntityStore partitionEntityStore)
+        public void RegisterPartitionEntityStore(Regex partitionNamePattern, IEntityStore partitionEntityStore)
         {
             state.RegisteredEntityStores.Insert(state.RegisteredEntityStores.Count - 1, 
-                new State.PartitionEntityStoreRegistration{PartitionNamePattern =  paritionNamePattern, EntityStore  = partitionEntityStore});
+                new State.PartitionEntityStoreRegistration{PartitionNamePattern =  partitionNamePattern, EntityStore  = partitionEntityStore});
         }
 
         public void Store(IStreamedEntity streamedEntity)

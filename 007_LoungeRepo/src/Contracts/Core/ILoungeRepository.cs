@@ -9,7 +9,7 @@ namespace LoungeRepo.Contracts.Core
     {
         void Store(object nonEntityRoot, string id);
 
-        void Store(object nonEntityRoot, string id, string parition);
+        void Store(object nonEntityRoot, string id, string partition);
 
         void Store(object entityRoot);
 

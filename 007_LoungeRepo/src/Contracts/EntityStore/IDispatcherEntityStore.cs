@@ -6,6 +6,6 @@ namespace LoungeRepo.Contracts.EntityStore
     {
         void RegisterDefaultPartitionEntityStore(IEntityStore partitionEntityStore);
 
-        void RegisterPartitionEntityStore(Regex paritionNamePattern, IEntityStore partitionEntityStore);
+        void RegisterPartitionEntityStore(Regex partitionNamePattern, IEntityStore partitionEntityStore);
     }
 }
