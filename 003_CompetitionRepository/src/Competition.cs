@@ -43,28 +43,26 @@ namespace CompetitionRepository
         /// Assigns an identifier when the competition has none and saves it keyed by that Id, so
         /// storing again overwrites the same entry.
         /// </summary>
-        public Competition StoreCompetition(Competition competiton)
+        public Competition StoreCompetition(Competition competition)
         {
             var compRepo = Helpers.GetCompetitionRepository();
-            if (competiton.Id.ToString() == "00000000-0000-0000-0000-000000000000")
+            if (competition.Id == Guid.Empty)
             {
-                var id = Guid.NewGuid();
-                competiton.Id = id;
+                competition.Id = Guid.NewGuid();
             }
 
-            compRepo.Store(competiton, competiton.Id.ToString());
+            compRepo.Store(competition, competition.Id.ToString());
             
-            return competiton;
+            return competition;
         }
 
         public IEnumerable<Competition> GetCompetitions()
         {
-            var parkRepo = Helpers.GetCompetitionRepository();
+            var compRepo = Helpers.GetCompetitionRepository();
             // All entities are read in before the extent is asked for, so it covers everything in
             // the data folder.
-            parkRepo.PrefetchAllEntities();
-            var parkColl = parkRepo.GetExtent<Competition>();
-            return parkColl;
+            compRepo.PrefetchAllEntities();
+            return compRepo.GetExtent<Competition>();
         }
 
         /// <summary>
@@ -72,9 +70,8 @@ namespace CompetitionRepository
         /// </summary>
         public Competition GetCompetition(Guid compId)
         {
-            var parkRepo = Helpers.GetCompetitionRepository();
-            var comp = parkRepo.Load<Competition>(compId.ToString());
-            return comp;
+            var compRepo = Helpers.GetCompetitionRepository();
+            return compRepo.Load<Competition>(compId.ToString());
         }
 
     }

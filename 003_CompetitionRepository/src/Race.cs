@@ -19,22 +19,21 @@ namespace CompetitionRepository
         /// Gives the race an identifier if it has none, appends it to the competition's races and
         /// saves the whole competition under its Id. OrderId is kept as given.
         /// </summary>
-        public Race InsertRace(Competition competiton, Race race)
+        public Race InsertRace(Competition competition, Race race)
         {
             var compRepo = Helpers.GetCompetitionRepository();
-            if (race.Id.ToString() == "00000000-0000-0000-0000-000000000000")
+            if (race.Id == Guid.Empty)
             {
-                var id = Guid.NewGuid();
-                race.Id = id;
+                race.Id = Guid.NewGuid();
             }
 
             // Races may be null until the first insert, so a one-item list is created then.
-            if (competiton.Races.IsNotNull())
-                competiton.Races.Add(race);
+            if (competition.Races.IsNotNull())
+                competition.Races.Add(race);
             else
-                competiton.Races = new List<Race>() { race };
+                competition.Races = new List<Race>() { race };
 
-            compRepo.Store(competiton, competiton.Id.ToString());
+            compRepo.Store(competition, competition.Id.ToString());
             
             return race;
         }

@@ -17,25 +17,23 @@ namespace CompetitionRepository
         /// Gives the team an identifier if it has none, appends it to the competition and saves the
         /// whole competition; nothing is stored for the team on its own.
         /// </summary>
-        public Team InsertTeam(Competition competiton, Team team)
+        public Team InsertTeam(Competition competition, Team team)
         {
             var compRepo = Helpers.GetCompetitionRepository();
-            // An unset Guid prints as all zeros, so only teams without an identifier get a new
-            // one.
-            if (team.Id.ToString() == "00000000-0000-0000-0000-000000000000")
+            // An unset Guid is Guid.Empty, so only teams without an identifier get a new one.
+            if (team.Id == Guid.Empty)
             {
-                var id = Guid.NewGuid();
-                team.Id = id;
+                team.Id = Guid.NewGuid();
             }
 
             // Teams may be null on a new or reloaded competition, so a list is created on the
             // first insert.
-            if (competiton.Teams.IsNotNull())
-                competiton.Teams.Add(team);
+            if (competition.Teams.IsNotNull())
+                competition.Teams.Add(team);
             else
-                competiton.Teams = new List<Team>() { team };
+                competition.Teams = new List<Team>() { team };
 
-            compRepo.Store(competiton, competiton.Id.ToString());
+            compRepo.Store(competition, competition.Id.ToString());
             
             return team;
         }
