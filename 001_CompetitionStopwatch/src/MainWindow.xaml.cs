@@ -286,7 +286,7 @@ namespace CompetitionStopwatch {
         private void clock_PropertyChanged(object sender, EventArgs e) {
             ctrlResults.CurrentCompetition = CurrentCompetition;
 
-            var selecteItem = (sender as Clock).cbTeam.SelectedItem as Team;
+            var selectedTeam = (sender as Clock).cbTeam.SelectedItem as Team;
 
             // The chosen team is removed only from clocks that have no team yet, so it is no
             // longer offered there. Clocks that already hold a team keep their full list.
@@ -296,7 +296,7 @@ namespace CompetitionStopwatch {
                     // assignment replaces the ComboBox source instead of setting the same instance
                     // again.
                     var list = ((List<Team>) clock.cbTeam.ItemsSource).ToList();
-                    list.Remove(selecteItem);
+                    list.Remove(selectedTeam);
                     clock.cbTeam.ItemsSource = list;
                 }
             }

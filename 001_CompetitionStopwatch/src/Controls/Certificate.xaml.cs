@@ -55,13 +55,11 @@ namespace CompetitionStopwatch.Controls
                 {
                     // Wait blocks until the task ends, so PDF and Word are rendered one after the
                     // other. A failure in the task is rethrown here and reaches the catch below.
-                    var resultTask = Task.Factory.StartNew(() => GenerateReport("pdf"));
-                    resultTask.Wait();
+                    Task.Factory.StartNew(() => GenerateReport("pdf")).Wait();
                 }
                 if (CheckBoxWord.IsChecked.Value)
                 {
-                    var resultTask = Task.Factory.StartNew(() => GenerateReport("word"));
-                    resultTask.Wait();
+                    Task.Factory.StartNew(() => GenerateReport("word")).Wait();
                 }
                 MessageBox.Show("Die Urkunden wurden unter " + filepath + " gespeichert.", "Fertig!");
             }

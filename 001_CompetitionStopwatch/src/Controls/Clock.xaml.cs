@@ -18,7 +18,7 @@ namespace CompetitionStopwatch.Controls
     public partial class Clock : UserControl
     {
         /// <summary>
-        /// The property changed evenhandler
+        /// The property changed event handler
         /// </summary>
         public event EventHandler PropertyChanged;
 
@@ -33,18 +33,18 @@ namespace CompetitionStopwatch.Controls
 
         Race currentSelectedRace;
 
-        TimeSpan currenValue;
+        TimeSpan currentValue;
 
         Competition currentCompetition;
 
         bool isRunning;
 
         /// <summary>
-        /// Gets or Sets the current time value. Don't use this to update the value. use UpdateValue() instead.
+        /// Gets or Sets the current time value.
         /// </summary>
         public TimeSpan CurrentValue
         {
-            get { return currenValue; }
+            get { return currentValue; }
             set
             {
                 // While the clock is stopped, assignments are ignored, so the shown and recorded
@@ -52,7 +52,7 @@ namespace CompetitionStopwatch.Controls
                 if (isRunning)
                 {
                     this.lblTime.Content = value.FormatToNiceTime();
-                    currenValue = value;
+                    currentValue = value;
                 }
             }
         }
@@ -144,16 +144,14 @@ namespace CompetitionStopwatch.Controls
                 }
                 else
                 {
-                    //Create the new Team..
+                    //Create the new result..
                     var result = new TeamResult { Id = Guid.NewGuid(), RaceTime = this.CurrentValue, Team = ((Team)this.cbTeam.SelectedItem) };
 
                     race.Results.Add(result);
                 }
 
                 //Save it
-                var comp = new Competition();
-
-                comp.StoreCompetition(this.currentCompetition);
+                new Competition().StoreCompetition(this.currentCompetition);
                 
                 // This is raised only after the save, so listeners see the updated results.
                 FirePropertyEvent();

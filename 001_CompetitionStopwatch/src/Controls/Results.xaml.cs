@@ -160,7 +160,7 @@ namespace CompetitionStopwatch.Controls
         Competition currentCompetition;
 
         /// <summary>
-        /// Cpnstructor.
+        /// Constructor.
         /// </summary>
         public Results()
         {
