@@ -17,14 +17,14 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
 
             //get actual location
             String strLocation = _browser.InvokeScript("getCenter").ToString();
-            // getCenter is expected to return text like "[Location 12.5, 48.1]"; the first value
-            // goes into lon and the second into lat. Fewer than two values throws
+            // getCenter is expected to return text like "[Location 48.1, 11.6]": the latitude,
+            // then the longitude. Fewer than two values throws
             // IndexOutOfRangeException.
             String[] array = strLocation.Replace("[", "").Replace("]", "").Replace("Location ", "").Split(',');
             // Invariant culture is required so a "." decimal parses the same on machines whose
             // locale uses ",".
-            lon = Convert.ToDouble(array[0].ToString(), CultureInfo.InvariantCulture);
-            lat = Convert.ToDouble(array[1].ToString(), CultureInfo.InvariantCulture);
+            lat = Convert.ToDouble(array[0], CultureInfo.InvariantCulture);
+            lon = Convert.ToDouble(array[1], CultureInfo.InvariantCulture);
             //get the actual zoom value
             Int32 intZoom = Convert.ToInt32(_browser.InvokeScript("GetZoom"));
 
@@ -45,9 +45,9 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
                 //set offset
                 _offset = 0.5;
 
-            // Left subtracts the offset from the second value and Right adds it; Up and Down
-            // change the first value instead.
-            _browser.InvokeScript("SetPosition", new object[] { lon, lat - _offset });
+            // Left subtracts the offset from the longitude and Right adds it; Up and Down
+            // change the latitude instead.
+            _browser.InvokeScript("SetPosition", new object[] { lat, lon - _offset });
         }
 
         public static void NavRight(ref WebBrowser _browser)
@@ -58,8 +58,8 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
             //get actual location
             String strLocation = _browser.InvokeScript("getCenter").ToString();
             String[] array = strLocation.Replace("[", "").Replace("]", "").Replace("Location ", "").Split(',');
-            lon = Convert.ToDouble(array[0].ToString(), CultureInfo.InvariantCulture);
-            lat = Convert.ToDouble(array[1].ToString(), CultureInfo.InvariantCulture);
+            lat = Convert.ToDouble(array[0], CultureInfo.InvariantCulture);
+            lon = Convert.ToDouble(array[1], CultureInfo.InvariantCulture);
             //get the actual zoom value
             Int32 intZoom = Convert.ToInt32(_browser.InvokeScript("GetZoom"));
 
@@ -77,7 +77,7 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
                 //set offset
                 _offset = 0.5;
 
-            _browser.InvokeScript("SetPosition", new object[] { lon, lat + _offset });
+            _browser.InvokeScript("SetPosition", new object[] { lat, lon + _offset });
         }
 
         public static void NavDown(ref WebBrowser _browser)
@@ -88,15 +88,15 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
             //get actual location
             String strLocation = _browser.InvokeScript("getCenter").ToString();
             String[] array = strLocation.Replace("[", "").Replace("]", "").Replace("Location ", "").Split(',');
-            lon = Convert.ToDouble(array[0].ToString(), CultureInfo.InvariantCulture);
-            lat = Convert.ToDouble(array[1].ToString(), CultureInfo.InvariantCulture);
+            lat = Convert.ToDouble(array[0], CultureInfo.InvariantCulture);
+            lon = Convert.ToDouble(array[1], CultureInfo.InvariantCulture);
             //get the actual zoom value
             Int32 intZoom = Convert.ToInt32(_browser.InvokeScript("GetZoom"));
 
             // Vertical panning uses a fixed step of 2 at every zoom; the zoom read above is not
             // used here.
             Double _offset = 2;
-            _browser.InvokeScript("SetPosition", new object[] { lon - _offset, lat });
+            _browser.InvokeScript("SetPosition", new object[] { lat - _offset, lon });
         }
 
         public static void NavUp(ref WebBrowser _browser)
@@ -107,13 +107,13 @@ namespace pridevel.Projects.Maps.Win7_Speech.Code
             //get actual location
             String strLocation = _browser.InvokeScript("getCenter").ToString();
             String[] array = strLocation.Replace("[", "").Replace("]", "").Replace("Location ", "").Split(',');
-            lon = Convert.ToDouble(array[0].ToString(), CultureInfo.InvariantCulture);
-            lat = Convert.ToDouble(array[1].ToString(), CultureInfo.InvariantCulture);
+            lat = Convert.ToDouble(array[0], CultureInfo.InvariantCulture);
+            lon = Convert.ToDouble(array[1], CultureInfo.InvariantCulture);
             //get the actual zoom value
             Int32 intZoom = Convert.ToInt32(_browser.InvokeScript("GetZoom"));
 
             Double _offset = 2;
-            _browser.InvokeScript("SetPosition", new object[] { lon + _offset, lat });
+            _browser.InvokeScript("SetPosition", new object[] { lat + _offset, lon });
         }
     }
 }
