@@ -10,7 +10,7 @@ Public Class Computers
         Return GetDrives(DriveType.Fixed)
     End Function
 
-    Public Shared Function GetRemoveableDrives() As List(Of ShellObject)
+    Public Shared Function GetRemovableDrives() As List(Of ShellObject)
         Return GetDrives(DriveType.Removable)
     End Function
 

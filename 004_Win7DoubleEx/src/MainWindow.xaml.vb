@@ -55,13 +55,11 @@ Public Class MainWindow
     End Sub
 
     Private Sub MainWindow_PreviewMouseDown(sender As Object, e As MouseButtonEventArgs) Handles Me.PreviewMouseDown
-        Const res As Boolean = True
-
         ' XButton1 is tested first, so if both side buttons are down, Backward wins. The Preview
         ' event lets the window see the press before either pane does.
-        If res = (e.XButton1 = MouseButtonState.Pressed) Then
+        If e.XButton1 = MouseButtonState.Pressed Then
             currentExplorer.Browse(NavigationLogDirection.Backward)
-        ElseIf res = (e.XButton2 = MouseButtonState.Pressed) Then
+        ElseIf e.XButton2 = MouseButtonState.Pressed Then
             currentExplorer.Browse(NavigationLogDirection.Forward)
         End If
     End Sub
@@ -116,7 +114,7 @@ Public Class MainWindow
 
     Private Sub OpenDrivesAndLibs(sender As Object, e As RoutedEventArgs)
         'Die Kategorien für Laufwerke und Bibliotheken werden über die Tag-Property angesprochen
-        'Damit kann der selbe Code für beide Buttons verwendet wrerden
+        'Damit kann der selbe Code für beide Buttons verwendet werden
         Try
             Dim kfs As KnownFolder = KnownFolderHelper.FromCanonicalName(DirectCast(e.OriginalSource, RibbonSplitButton).Tag.ToString)
             currentExplorer.Navigate(kfs)
@@ -134,7 +132,7 @@ Public Class MainWindow
         ' The lists are rebuilt on every opening, so drives attached since the last opening
         ' appear.
         btnDrivesCategory.ItemsSource = Computers.GetFixedDrives()
-        btnRemoveableCategory.ItemsSource = Computers.GetRemoveableDrives()
+        btnRemovableCategory.ItemsSource = Computers.GetRemovableDrives()
         btnNetworkCategory.ItemsSource = Computers.GetNetworkDrives()
     End Sub
 

@@ -20,7 +20,7 @@ Public Class ShellTests
     <Fact>
     Public Sub DriveListsHoldEachReadyDriveOnceAsAFolderOfComputer()
         Dim fixedDrives = Win7DoubleEx.Computers.GetFixedDrives()
-        Dim otherDrives = Win7DoubleEx.Computers.GetRemoveableDrives().Concat(Win7DoubleEx.Computers.GetNetworkDrives())
+        Dim otherDrives = Win7DoubleEx.Computers.GetRemovableDrives().Concat(Win7DoubleEx.Computers.GetNetworkDrives())
 
         Assert.Contains(Path.GetPathRoot(Environment.CurrentDirectory), fixedDrives.Select(Function(d) d.ParsingName))
         Assert.Empty(otherDrives.Select(Function(d) d.ParsingName).Intersect(fixedDrives.Select(Function(d) d.ParsingName)))
