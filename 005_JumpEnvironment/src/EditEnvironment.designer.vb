@@ -23,7 +23,7 @@ Partial Class EditEnvironment
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Me.lbEnvironments = New System.Windows.Forms.ComboBox()
+        Me.cbEnvironments = New System.Windows.Forms.ComboBox()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.gbEnvironment = New System.Windows.Forms.GroupBox()
         Me.butNewEnvironment = New System.Windows.Forms.Button()
@@ -38,14 +38,14 @@ Partial Class EditEnvironment
         Me.cmsNotify.SuspendLayout()
         Me.SuspendLayout()
         '
-        'lbEnvironments
+        'cbEnvironments
         '
-        Me.lbEnvironments.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.lbEnvironments.FormattingEnabled = True
-        Me.lbEnvironments.Location = New System.Drawing.Point(80, 12)
-        Me.lbEnvironments.Name = "lbEnvironments"
-        Me.lbEnvironments.Size = New System.Drawing.Size(206, 21)
-        Me.lbEnvironments.TabIndex = 0
+        Me.cbEnvironments.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cbEnvironments.FormattingEnabled = True
+        Me.cbEnvironments.Location = New System.Drawing.Point(80, 12)
+        Me.cbEnvironments.Name = "cbEnvironments"
+        Me.cbEnvironments.Size = New System.Drawing.Size(206, 21)
+        Me.cbEnvironments.TabIndex = 0
         '
         'Label1
         '
@@ -137,7 +137,7 @@ Partial Class EditEnvironment
         Me.Controls.Add(Me.butNewEnvironment)
         Me.Controls.Add(Me.gbEnvironment)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.lbEnvironments)
+        Me.Controls.Add(Me.cbEnvironments)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.KeyPreview = True
         Me.MaximizeBox = False
@@ -149,7 +149,7 @@ Partial Class EditEnvironment
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents lbEnvironments As System.Windows.Forms.ComboBox
+    Friend WithEvents cbEnvironments As System.Windows.Forms.ComboBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents gbEnvironment As System.Windows.Forms.GroupBox
     Friend WithEvents butNewEnvironment As System.Windows.Forms.Button

@@ -44,15 +44,15 @@ Public Class EditEnvironment
     End Sub
 
     Private Sub UpdateCombobox()
-        lbEnvironments.Items.Clear()
-        lbEnvironments.Items.AddRange(EnvManager.Environments.ToArray())
+        cbEnvironments.Items.Clear()
+        cbEnvironments.Items.AddRange(EnvManager.Environments.ToArray())
 
         SelectCurrentItem()
     End Sub
 
     Private Sub SelectFirstItem()
-        If lbEnvironments.Items.Count > 0 Then
-            lbEnvironments.SelectedIndex = 0
+        If cbEnvironments.Items.Count > 0 Then
+            cbEnvironments.SelectedIndex = 0
         End If
     End Sub
 
@@ -60,7 +60,7 @@ Public Class EditEnvironment
         ' Keeps the edited environment selected after a reload; without one the first entry is
         ' taken, and an empty list selects nothing.
         If Not EnvEditor.CurrentEnvironment Is Nothing Then
-            lbEnvironments.SelectedItem = EnvEditor.CurrentEnvironment
+            cbEnvironments.SelectedItem = EnvEditor.CurrentEnvironment
         Else
             SelectFirstItem()
         End If
@@ -128,8 +128,8 @@ Public Class EditEnvironment
         End If
     End Sub
 
-    Private Sub lbEnvironments_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lbEnvironments.SelectedIndexChanged
-        EnvEditor.CurrentEnvironment = lbEnvironments.SelectedItem
+    Private Sub cbEnvironments_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbEnvironments.SelectedIndexChanged
+        EnvEditor.CurrentEnvironment = cbEnvironments.SelectedItem
     End Sub
 
     Private Sub butDeleteEnvironment_Click(sender As Object, e As EventArgs) Handles butDeleteEnvironment.Click

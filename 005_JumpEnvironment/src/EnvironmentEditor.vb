@@ -120,8 +120,7 @@ Public Class EnvironmentEditor
 
     Private Sub tsmiExecute_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiExecute.Click
         For Each App In lbApplications.SelectedItems
-            Dim Application = CType(App, JumpEnvironment.Application)
-            Application.Execute()
+            CType(App, JumpEnvironment.Application).Execute()
         Next
     End Sub
 

@@ -49,9 +49,9 @@ Namespace JumpEnvironment
 		Public Shared Sub CreateDefaultEnvironmentsFile()
 			Dim defaultEnvironments As List(Of Environment) = New List(Of Environment)()
 
-			Dim delEnv As Environment = New Environment("Testumgebung", "malen", EnvironmentChangeAction.AskForClose)
-			defaultEnvironments.Add(delEnv)
-			delEnv.Applications.Add(New Application("mspaint.exe"))
+			Dim defaultEnvironment As Environment = New Environment("Testumgebung", "malen", EnvironmentChangeAction.AskForClose)
+			defaultEnvironments.Add(defaultEnvironment)
+			defaultEnvironment.Applications.Add(New Application("mspaint.exe"))
 
 			' FileMode.Create truncates any existing file.
 			Using fs As FileStream = New FileStream(ApplicationConfig.EnvironmentsFilePath, FileMode.Create)

@@ -65,20 +65,20 @@ Namespace JumpEnvironment
 		Private Sub LoadEnvironments()
 			If File.Exists(ApplicationConfig.EnvironmentsFilePath) Then
 
-				Using fs2 As FileStream = New FileStream(ApplicationConfig.EnvironmentsFilePath, FileMode.Open)
-					Dim xs2 As XmlSerializer = New XmlSerializer(GetType(List(Of Environment)))
+				Using fs As FileStream = New FileStream(ApplicationConfig.EnvironmentsFilePath, FileMode.Open)
+					Dim xs As XmlSerializer = New XmlSerializer(GetType(List(Of Environment)))
 					' Replaces the empty list from the constructor; if the file is missing, that
 					' empty list stays.
-					Environments = CType(xs2.Deserialize(fs2), List(Of Environment))
+					Environments = CType(xs.Deserialize(fs), List(Of Environment))
 				End Using
 			End If
 		End Sub
 
         Public Sub SaveEnvironments()
             If Environments IsNot Nothing Then
-                Using fs2 As FileStream = New FileStream(ApplicationConfig.EnvironmentsFilePath, FileMode.Create)
-                    Dim xs2 As XmlSerializer = New XmlSerializer(Environments.[GetType]())
-                    xs2.Serialize(fs2, Environments)
+                Using fs As FileStream = New FileStream(ApplicationConfig.EnvironmentsFilePath, FileMode.Create)
+                    Dim xs As XmlSerializer = New XmlSerializer(Environments.[GetType]())
+                    xs.Serialize(fs, Environments)
                 End Using
             End If
         End Sub

@@ -8,11 +8,11 @@ Namespace JumpEnvironment
 		Public Listening As Boolean = False
 
 		Public Sub New(commands As List(Of String))
-			InitSpeechRecognization()
+			InitSpeechRecognition()
 			LoadGrammar(commands.ToArray())
 		End Sub
 
-		Private Sub InitSpeechRecognization()
+		Private Sub InitSpeechRecognition()
 			Try
 				Recognizer = New SpeechRecognitionEngine()
 				Recognizer.SetInputToDefaultAudioDevice()
