@@ -19,10 +19,9 @@ namespace JustTweets.Domain {
 		}
 
 		public void AddDefault() {
-			// The literal types match USER_FEED, LIST_FEED and SEARCH_FEED.
-			App.Services.SettingsViewModel.AddColumn("@beldalio", 0);
-			App.Services.SettingsViewModel.AddColumn("@beldalio/news", 1);
-			App.Services.SettingsViewModel.AddColumn("#mix11", 2);
+			App.Services.SettingsViewModel.AddColumn("@beldalio", USER_FEED);
+			App.Services.SettingsViewModel.AddColumn("@beldalio/news", LIST_FEED);
+			App.Services.SettingsViewModel.AddColumn("#mix11", SEARCH_FEED);
 		}
 
 		/// <summary>

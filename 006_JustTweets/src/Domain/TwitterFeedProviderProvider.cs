@@ -3,9 +3,9 @@ using JustTweets.Domain.FeedProvider;
 
 namespace JustTweets.Domain {
 	public class TwitterFeedProviderProvider {
-		public JustTweets.Domain.FeedProvider.TwitterFeedProvider List { get; private set; }
-		public JustTweets.Domain.FeedProvider.TwitterFeedProvider User { get; private set; }
-		public JustTweets.Domain.FeedProvider.TwitterFeedProvider Search { get; private set; }
+		public TwitterFeedProvider List { get; private set; }
+		public TwitterFeedProvider User { get; private set; }
+		public TwitterFeedProvider Search { get; private set; }
 
 		/// <summary>
 		/// All three providers share one DownloadClient and are created once, so every column of a

@@ -97,10 +97,9 @@ namespace JustTweets.ViewModel
 
         private bool AddTweetsWhenValidId(Func<TwitterFeedProviderProvider, TwitterFeedProvider> feedType, string id)
         {
-            var valid = true;
-            // Assignment, not comparison: valid takes the check's result. An invalid id shows a
-            // dialog and adds no column.
-            if(valid = IsValidIdentifier(feedType,id))
+            var valid = IsValidIdentifier(feedType,id);
+            // An invalid id shows a dialog and adds no column.
+            if(valid)
                 AddTweets(feedType, id);
             else
                 NotifyInvalidIdentifier(feedType, id);

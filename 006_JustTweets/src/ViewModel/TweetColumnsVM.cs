@@ -90,13 +90,13 @@ namespace JustTweets.ViewModel
                 first.MarkAsPrimary();
         }
 
-        private bool IsNullOrEmptyOrWhiteSpace(string s) => string.IsNullOrEmpty(CurrentIdentifier) || string.IsNullOrWhiteSpace(CurrentIdentifier);
+        private bool IsNullOrEmptyOrWhiteSpace(string s) => string.IsNullOrWhiteSpace(s);
         private string GetFeedTypeByIndex(int index) {
             switch(index)
             {
-                case 0: return "User";
-                case 1: return "List";
-                case 2: return "Search";
+                case FeedManager.USER_FEED: return "User";
+                case FeedManager.LIST_FEED: return "List";
+                case FeedManager.SEARCH_FEED: return "Search";
                 // An index outside 0–2 gets an empty label, but the raw index still goes to
                 // AddFeed.
                 default: return "";

@@ -65,7 +65,7 @@ namespace JustTweets.Domain.FeedProvider
 			string address = string.Format("http://twitter.com/{0}/{1}", user.Replace("@",""), list);
 			var loader = GetAsynchedParsing(address, m => GetTweetsFromHtml(m));
 
-			return new TwitterFeed(loader,address, 1);
+			return new TwitterFeed(loader,address, FeedManager.LIST_FEED);
 			
 
 

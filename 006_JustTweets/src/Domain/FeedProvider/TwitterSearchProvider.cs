@@ -22,7 +22,7 @@ namespace JustTweets.Domain.FeedProvider
 
 			var loader = GetAsynchedParsing(address, m => ParseDownloadedContent(m));
 
-			return new TwitterFeed(loader, "http://twitter.com/#search?q=" + identifier, 2);
+			return new TwitterFeed(loader, "http://twitter.com/#search?q=" + identifier, FeedManager.SEARCH_FEED);
         }
         public override string GetTypeName()
         {
@@ -74,15 +74,15 @@ namespace JustTweets.Domain.FeedProvider
 		}
 		private Uri GetTweetLink(XElement tweet, XNamespace atomNS)
 		{
-			var imgE = GetLinkByType("text/html", tweet, atomNS);
-			return new Uri((string)imgE.Attribute("href"));
+			var link = GetLinkByType("text/html", tweet, atomNS);
+			return new Uri((string)link.Attribute("href"));
 		}
 
 		private XElement GetLinkByType(string type, XElement tweet, XNamespace atomNS)
 		{
 			// Every link must carry a type attribute, or .Value throws. First throws when no link
 			// has the requested type.
-			var links = tweet.Descendants(atomNS + "link").Cast<XElement>().Where(imgE => imgE.Attribute("type").Value == type);
+			var links = tweet.Descendants(atomNS + "link").Where(link => link.Attribute("type").Value == type);
 
 			return links.First();
 		}

@@ -38,10 +38,8 @@ namespace JustTweets.Domain.FeedProvider {
 
 			// Entries are converted lazily, so errors in an entry surface when the sequence is
 			// enumerated, not during XDocument.Parse.
-			var feed = doc.Descendants(atomNS + "entry")
+			return doc.Descendants(atomNS + "entry")
 				.Select(tweet => NewTweet(tweet, atomNS));
-
-			return feed;
 		}
 
 		public Tweet NewTweet(XElement tweet, XNamespace atomNS) {
@@ -80,8 +78,7 @@ namespace JustTweets.Domain.FeedProvider {
 		private XElement GetLinkByType(string type, XElement tweet, XNamespace atomNS) {
 			// Every link must carry a type attribute, or reading Value throws.
 			var links = tweet.Descendants(atomNS + "link")
-				.Cast<XElement>()
-				.Where(imgE => imgE.Attribute("type").Value == type);
+				.Where(link => link.Attribute("type").Value == type);
 
 			// First throws InvalidOperationException when the entry has no link of this type.
 			return links.First();
